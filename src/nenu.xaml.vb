@@ -1,0 +1,11 @@
+Imports System.Windows.Controls
+Partial Public Class nenu
+    Inherits UserControl
+
+    ''' <summary>
+    ''' Loads its layout from pth/nenu.xaml and adds no code of its own.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+End Class
