@@ -13,6 +13,35 @@ Partial Public Class MainPage
     Private Frogs As List(Of FrogPos)
     Dim D1 As Duration
     ''' <summary>
+    ''' Lays the seven stones on MainCvs in stone order, the lily pad as child 3, and the Reset
+    ''' button right of stone 6. Tmr's interval covers the longest move, a hop of twice D1.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        Frogs = New List(Of FrogPos)(New FrogPos(6) {})
+        D1 = New Duration(TimeSpan.FromMilliseconds(300))
+        Go = New Storyboard
+        Jump = New Storyboard
+        [Tmr] = New System.Windows.Threading.DispatcherTimer
+        [Tmr].Interval = TimeSpan.FromMilliseconds(600)
+        Dim i As Integer
+        For i = 0 To 6
+            If i = 3 Then
+                MainCvs.Children.Add(New nenu)
+            Else
+                Dim Frog As New Anim
+                Frog.FrameNumber = 4
+                Frog.RubanUriString = If(i < 3, "../img/browngo.png", "../img/greengo.png")
+                AddHandler Frog.AnimMouseLeftButtonDown, AddressOf Frog_MouseLeftButtonDown
+                MainCvs.Children.Add(Frog)
+            End If
+        Next i
+        ResetBtn = New Button
+        System.Windows.Controls.Canvas.SetLeft(ResetBtn, 96 * 7)
+        BckCvs.Children.Add(ResetBtn)
+        ResetBtn_Click(ResetBtn, New RoutedEventArgs)
+    End Sub
+    ''' <summary>
     ''' Rebuilds Str from the stones in order (BBBVGGG at start) and starts Tmr, so the solved check
     ''' runs on the next tick.
     ''' </summary>
