@@ -14,6 +14,6 @@ Partial Public Class nenu
         _contentLoaded = True
 
         'Load the XAML Resources
-        Global.System.Windows.Application.LoadComponent(Me, New Global.System.Uri("/Furufroog;component/pth/nenu.xaml", Global.System.UriKind.Relative))
+        Global.System.Windows.Application.LoadComponent(Me, New Global.System.Uri("/Furufroog;component/nenu.xaml", Global.System.UriKind.Relative))
     End Sub
 End Class

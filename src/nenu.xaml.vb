@@ -3,7 +3,7 @@ Partial Public Class nenu
     Inherits UserControl
 
     ''' <summary>
-    ''' Loads its layout from pth/nenu.xaml and adds no code of its own.
+    ''' Loads its layout from nenu.xaml and adds no code of its own.
     ''' </summary>
     Public Sub New()
         InitializeComponent()
