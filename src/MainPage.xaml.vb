@@ -84,9 +84,9 @@ Partial Public Class MainPage
                         ' Tag takes the destination now, because Go_Completed places the frog from
                         ' it.
                         Ctl.Tag = i - 1
-                        Dim Dam As Media.Animation.DoubleAnimationBase = New System.Windows.Media.Animation.DoubleAnimation()
+                        Dim Dam As New DoubleAnimation
                         Dam.Duration = D1
-                        With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                        With Dam
                             ' Only To is set, so the slide starts from the current left. Stepping
                             ' from stone 4 to stone 3 ends at 288.
                             .To = 96 * (i - 1)
@@ -106,9 +106,9 @@ Partial Public Class MainPage
                         Ctl.RubanUriString = "../img/greenjump.png"
                         Ctl.Animated = True
                         Ctl.Tag = i - 2
-                        Dim Dam As Media.Animation.DoubleAnimationBase = New System.Windows.Media.Animation.DoubleAnimation()
+                        Dim Dam As New DoubleAnimation
                         Dam.Duration = D1
-                        With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                        With Dam
                             .To = 96 * (i - 2)
                             With Go
                                 .Children.Add(Dam)
@@ -119,7 +119,7 @@ Partial Public Class MainPage
                         End With
                         Dam = New System.Windows.Media.Animation.DoubleAnimation()
                         Dam.Duration = D1
-                        With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                        With Dam
                             .From = 0
                             ' AutoReverse makes a hop 48 up and back down on Canvas.Top, lasting
                             ' twice D1.
@@ -144,9 +144,9 @@ Partial Public Class MainPage
                         Ctl.RubanUriString = "../img/browngo.png"
                         Ctl.Animated = True
                         Ctl.Tag = i + 1
-                        Dim Dam As Media.Animation.DoubleAnimationBase = New System.Windows.Media.Animation.DoubleAnimation()
+                        Dim Dam As New DoubleAnimation
                         Dam.Duration = D1
-                        With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                        With Dam
                             .To = 96 * (i + 1)
                             With Go
                                 .Children.Add(Dam)
@@ -157,7 +157,7 @@ Partial Public Class MainPage
                         End With
                         Dam = New System.Windows.Media.Animation.DoubleAnimation()
                         Dam.Duration = D1
-                        With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                        With Dam
                             .From = 0
                             ' A brown step also hops, but only 20 high. A green step does not hop.
                             .To = -20
@@ -178,9 +178,9 @@ Partial Public Class MainPage
                             Ctl.RubanUriString = "../img/brownjump.png"
                             Ctl.Animated = True
                             Ctl.Tag = i + 2
-                            Dim Dam As Media.Animation.DoubleAnimationBase = New System.Windows.Media.Animation.DoubleAnimation()
+                            Dim Dam As New DoubleAnimation
                             Dam.Duration = D1
-                            With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                            With Dam
                                 .To = 96 * (i + 2)
                                 With Go
                                     .Children.Add(Dam)
@@ -191,7 +191,7 @@ Partial Public Class MainPage
                             End With
                             Dam = New System.Windows.Media.Animation.DoubleAnimation()
                             Dam.Duration = D1
-                            With CType(Dam, System.Windows.Media.Animation.DoubleAnimation)
+                            With Dam
                                 .From = 0
                                 .To = -48
                                 .AutoReverse = True

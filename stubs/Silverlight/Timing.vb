@@ -81,12 +81,8 @@ Namespace System.Windows.Media.Animation
         Friend TargetProperty As PropertyPath
     End Class
 
-    Public Class DoubleAnimationBase
-        Inherits Timeline
-    End Class
-
     Public Class DoubleAnimation
-        Inherits DoubleAnimationBase
+        Inherits Timeline
         Public Property From As Double?
         Public Property [To] As Double?
     End Class
