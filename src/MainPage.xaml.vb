@@ -11,15 +11,15 @@ Partial Public Class MainPage
     ''' frog control's Tag holds its index in this list.
     ''' </summary>
     Private Frogs As List(Of FrogPos)
-    Dim D1 As Duration
+    Dim MoveDuration As Duration
     ''' <summary>
     ''' Lays the seven stones on MainCvs in stone order, the lily pad as child 3, and the Reset
-    ''' button right of stone 6. Tmr's interval covers the longest move, a hop of twice D1.
+    ''' button right of stone 6. Tmr's interval covers the longest move, a hop of twice MoveDuration.
     ''' </summary>
     Public Sub New()
         InitializeComponent()
         Frogs = New List(Of FrogPos)(New FrogPos(6) {})
-        D1 = New Duration(TimeSpan.FromMilliseconds(300))
+        MoveDuration = New Duration(TimeSpan.FromMilliseconds(300))
         Go = New Storyboard
         Jump = New Storyboard
         [Tmr] = New System.Windows.Threading.DispatcherTimer
@@ -42,14 +42,14 @@ Partial Public Class MainPage
         ResetBtn_Click(ResetBtn, New RoutedEventArgs)
     End Sub
     ''' <summary>
-    ''' Rebuilds Str from the stones in order (BBBVGGG at start) and starts Tmr, so the solved check
+    ''' Rebuilds Board from the stones in order (BBBVGGG at start) and starts Tmr, so the solved check
     ''' runs on the next tick.
     ''' </summary>
     Private Sub UpdateScreen()
         Dim CurrFrogPos As FrogPos
-        Str = ""
+        Board = ""
         For Each CurrFrogPos In Frogs
-            Str = Str + CurrFrogPos.ToString
+            Board = Board + CurrFrogPos.ToString
         Next CurrFrogPos
         [Tmr].Start()
     End Sub
@@ -85,7 +85,7 @@ Partial Public Class MainPage
                         ' it.
                         Ctl.Tag = i - 1
                         Dim Dam As New DoubleAnimation
-                        Dam.Duration = D1
+                        Dam.Duration = MoveDuration
                         With Dam
                             ' Only To is set, so the slide starts from the current left. Stepping
                             ' from stone 4 to stone 3 ends at 288.
@@ -107,7 +107,7 @@ Partial Public Class MainPage
                         Ctl.Animated = True
                         Ctl.Tag = i - 2
                         Dim Dam As New DoubleAnimation
-                        Dam.Duration = D1
+                        Dam.Duration = MoveDuration
                         With Dam
                             .To = 96 * (i - 2)
                             With Go
@@ -118,11 +118,11 @@ Partial Public Class MainPage
                             End With
                         End With
                         Dam = New System.Windows.Media.Animation.DoubleAnimation()
-                        Dam.Duration = D1
+                        Dam.Duration = MoveDuration
                         With Dam
                             .From = 0
                             ' AutoReverse makes a hop 48 up and back down on Canvas.Top, lasting
-                            ' twice D1.
+                            ' twice MoveDuration.
                             .To = -48
                             .AutoReverse = True
                             With Jump
@@ -145,7 +145,7 @@ Partial Public Class MainPage
                         Ctl.Animated = True
                         Ctl.Tag = i + 1
                         Dim Dam As New DoubleAnimation
-                        Dam.Duration = D1
+                        Dam.Duration = MoveDuration
                         With Dam
                             .To = 96 * (i + 1)
                             With Go
@@ -156,7 +156,7 @@ Partial Public Class MainPage
                             End With
                         End With
                         Dam = New System.Windows.Media.Animation.DoubleAnimation()
-                        Dam.Duration = D1
+                        Dam.Duration = MoveDuration
                         With Dam
                             .From = 0
                             ' A brown step also hops, but only 20 high. A green step does not hop.
@@ -179,7 +179,7 @@ Partial Public Class MainPage
                             Ctl.Animated = True
                             Ctl.Tag = i + 2
                             Dim Dam As New DoubleAnimation
-                            Dam.Duration = D1
+                            Dam.Duration = MoveDuration
                             With Dam
                                 .To = 96 * (i + 2)
                                 With Go
@@ -190,7 +190,7 @@ Partial Public Class MainPage
                                 End With
                             End With
                             Dam = New System.Windows.Media.Animation.DoubleAnimation()
-                            Dam.Duration = D1
+                            Dam.Duration = MoveDuration
                             With Dam
                                 .From = 0
                                 .To = -48
@@ -236,13 +236,13 @@ Partial Public Class MainPage
     End Sub
     Private WithEvents Tmr As System.Windows.Threading.DispatcherTimer
     Private WithEvents ResetBtn As Button
-    Private Str As String
+    Private Board As String
     Private Sub Tmr_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles [Tmr].Tick
         [Tmr].Stop()
         IsOneFrogSelected = False
         ' The puzzle is solved when every G is on stones 0 to 2 and every B is on stones 4 to 6.
         ' The letters are the FrogPos member names.
-        If Str = "GGGVBBB" Then
+        If Board = "GGGVBBB" Then
             [EndTbk].Visibility = Windows.Visibility.Visible
         End If
     End Sub
@@ -270,7 +270,7 @@ Partial Public Class MainPage
     End Sub
 End Class
 ''' <summary>
-''' V marks the empty stone, and G and B are the two frog kinds. The member names make up Str.
+''' V marks the empty stone, and G and B are the two frog kinds. The member names make up Board.
 ''' </summary>
 Public Enum FrogPos
     V
