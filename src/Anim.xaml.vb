@@ -12,15 +12,15 @@ Partial Public Class Anim
     Sub New()
         Svr = New ScrollViewer
         With Svr
-            .Height = 96
-            .Width = 96
+            .Height = _Size
+            .Width = _Size
             .BorderThickness = New Thickness(0)
             .Padding = New Thickness(0)
             .HorizontalScrollBarVisibility = Controls.ScrollBarVisibility.Hidden
             .VerticalScrollBarVisibility = Controls.ScrollBarVisibility.Hidden
         End With
         Tmr = New Windows.Threading.DispatcherTimer
-        Tmr.Interval = TimeSpan.FromMilliseconds(50)
+        Tmr.Interval = TimeSpan.FromMilliseconds(_Interval)
         Img = New Image
         InitializeComponent()
         Svr.Content = Img
@@ -80,9 +80,6 @@ Partial Public Class Anim
             End Select
         End Set
     End Property
-    ''' <summary>
-    ''' Must agree with the 50 ms set on Tmr in the constructor.
-    ''' </summary>
     Private _Interval As Integer = 50
     Public Property Interval() As Integer
         Get
