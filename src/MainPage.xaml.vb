@@ -212,7 +212,6 @@ Partial Public Class MainPage
             [FrgMel].Stop()
             [FrgMel].Play()
             UpdateScreen()
-        ElseIf IsOneFrogSelected = True Then
         End If
     End Sub
     ''' <summary>
